@@ -44,12 +44,12 @@ Public Class SetLabelStyleTP
         ' Sorting before binding fixes the drop-down order, so the first entry shown is the first
         ' one alphabetically.
         labelList.Sort()
+        MyControlArray = New ButtonArrayLabelStyle(gbStyles)
         cbxLabelTypeSelector.DataSource = labelList
 
         ' With a DropDownList, Text is the selected item, which here is the first sorted entry.
         currObject = cbxLabelTypeSelector.Text
 
-        MyControlArray = New ButtonArrayLabelStyle(gbStyles)
         Me.AutoScroll = True
 
     End Sub

@@ -74,9 +74,9 @@ Public Class SetObjectStyleTP
             ' Sorting before binding makes the first list entry, and so the initial currObject,
             ' the alphabetically first type.
             objectlist.Sort()
+            MyControlArray = New ButtonArrayObjectStyle(Me.gbStyles)
             Me.cbxObjectTypeSelector.DataSource = objectlist
             currObject = cbxObjectTypeSelector.Text
-            MyControlArray = New ButtonArrayObjectStyle(Me.gbStyles)
             Me.AutoScroll = True
 
         End Sub
