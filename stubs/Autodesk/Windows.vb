@@ -37,6 +37,14 @@ Namespace Autodesk.AutoCAD.Windows
             page.Controls.Add(control)
             Tabs.TabPages.Add(page)
         End Sub
+
+        ''' <summary>Every palette is loaded once the set is shown, as the host loads them.</summary>
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
+            MyBase.OnShown(e)
+            For i As Integer = Tabs.TabCount - 1 To 0 Step -1
+                Tabs.SelectedIndex = i
+            Next
+        End Sub
     End Class
 
 End Namespace
