@@ -70,9 +70,6 @@ Partial Public Class GeneralControls
                                     ' to write before StyleId can be set.
                                     AlignObj.UpgradeOpen()
                                     AlignObj.StyleId = style.ObjectId
-                                    ' Commit makes the new style part of the drawing. Without it,
-                                    ' the assignment is undone when the transaction is disposed.
-                                    tr.Commit()
                                     AlignObj.DowngradeOpen()
 
                                     ' The message repeats the names that were passed in, not names
@@ -116,7 +113,6 @@ Partial Public Class GeneralControls
                                         ' StyleId needs write access.
                                         FeatObj.UpgradeOpen()
                                         FeatObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         FeatObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected feature line " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -157,7 +153,6 @@ Partial Public Class GeneralControls
 
                                         parcelObj.UpgradeOpen()
                                         parcelObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         parcelObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected parcel " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -198,7 +193,6 @@ Partial Public Class GeneralControls
 
                                         pipeObj.UpgradeOpen()
                                         pipeObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         pipeObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected pipe " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -241,7 +235,6 @@ Partial Public Class GeneralControls
 
                                         ProfObj.UpgradeOpen()
                                         ProfObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         ProfObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected profile " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -283,7 +276,6 @@ Partial Public Class GeneralControls
 
                                         ProfViewObj.UpgradeOpen()
                                         ProfViewObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         ProfViewObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected profile view " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -340,7 +332,6 @@ Partial Public Class GeneralControls
 
                                                 sectionObj.UpgradeOpen()
                                                 sectionObj.StyleId = style.ObjectId
-                                                tr.Commit()
                                                 sectionObj.DowngradeOpen()
 
                                                 acCurEd.WriteMessage(vbLf & "Selected section " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -396,7 +387,6 @@ Partial Public Class GeneralControls
 
                                                 sectionviewObj.UpgradeOpen()
                                                 sectionviewObj.StyleId = style.ObjectId
-                                                tr.Commit()
                                                 sectionviewObj.DowngradeOpen()
 
                                                 acCurEd.WriteMessage(vbLf & "Selected section view " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -445,7 +435,6 @@ Partial Public Class GeneralControls
 
                                         strObj.UpgradeOpen()
                                         strObj.StyleId = style.ObjectId
-                                        tr.Commit()
                                         strObj.DowngradeOpen()
 
                                         acCurEd.WriteMessage(vbLf & "Selected structure " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -484,7 +473,6 @@ Partial Public Class GeneralControls
 
                                     surfaceObj.UpgradeOpen()
                                     surfaceObj.StyleId = style.ObjectId
-                                    tr.Commit()
                                     surfaceObj.DowngradeOpen()
 
                                     acCurEd.WriteMessage(vbLf & "Selected surface " & ObjectName & " style changed to " & StyleName & " ... ")
@@ -498,6 +486,10 @@ Partial Public Class GeneralControls
                     Next
 
                 End If
+
+                ' One commit after the search keeps every style set above; the transaction stays
+                ' open until then, so every object in the walk can still be opened through it.
+                tr.Commit()
 
             End Using ' end of transaction
         End Using 'end of current document

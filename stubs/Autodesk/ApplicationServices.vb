@@ -29,7 +29,12 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Inherits Core.Application
 
         Public Shared Function ShowModalDialog(ByVal form As Form) As DialogResult
-            Return form.ShowDialog()
+            Try
+                Return form.ShowDialog()
+            Catch ex As ObjectDisposedException When form.IsDisposed
+                ' Mono disposes a dialog that closes itself while it loads; it ends as cancelled.
+                Return DialogResult.Cancel
+            End Try
         End Function
     End Class
 

@@ -17,6 +17,14 @@ Module Host
         Dim doc As Document = Application.DocumentManager.Open(args(0))
         Console.Write(doc.Database.Listing())
 
+        ' The plug-in's own dependencies come from its folder, whatever version it asks for.
+        Dim pluginFolder As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(args(1)))
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve,
+            Function(sender, e)
+                Dim file As String = IO.Path.Combine(pluginFolder, New AssemblyName(e.Name).Name & ".dll")
+                Return If(IO.File.Exists(file), Assembly.LoadFrom(file), Nothing)
+            End Function
+
         Dim command As MethodInfo = (From t In Assembly.LoadFrom(args(1)).GetTypes()
                                      From m In t.GetMethods()
                                      Where m.GetCustomAttributes(Of CommandMethodAttribute)().Any(Function(a) a.GlobalName.Equals(args(2), StringComparison.OrdinalIgnoreCase))

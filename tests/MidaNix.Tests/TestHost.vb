@@ -20,7 +20,8 @@ Module TestHost
     Function Answer(ByVal action As Action, ParamArray answers As String()) As String
         Dim written As New StringWriter
         Dim console As TextWriter = System.Console.Out
-        System.Console.SetIn(New StringReader(String.Join(vbLf, answers) & vbLf))
+        PreviewAtPrompts.Clear()
+        System.Console.SetIn(New Answers(String.Join(vbLf, answers) & vbLf))
         System.Console.SetOut(written)
         Try
             action()
@@ -29,6 +30,34 @@ Module TestHost
         End Try
         Return written.ToString()
     End Function
+
+    ''' <summary>The SelectionPreview value at each prompt of the last Answer call.</summary>
+    Public ReadOnly PreviewAtPrompts As New List(Of Object)
+
+    Private Class Answers
+        Inherits StringReader
+
+        Public Sub New(ByVal text As String)
+            MyBase.New(text)
+        End Sub
+
+        Public Overrides Function ReadLine() As String
+            PreviewAtPrompts.Add(Application.GetSystemVariable("SelectionPreview"))
+            Return MyBase.ReadLine()
+        End Function
+    End Class
+
+    ''' <summary>Runs handler once on the first shown form that match accepts, from the window loop.</summary>
+    Sub WhenShown(ByVal match As Func(Of Form, Boolean), ByVal handler As Action(Of Form))
+        Dim onIdle As EventHandler = Nothing
+        onIdle = Sub(sender, e)
+                     Dim form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
+                     If form Is Nothing Then Return
+                     RemoveHandler System.Windows.Forms.Application.Idle, onIdle
+                     handler(form)
+                 End Sub
+        AddHandler System.Windows.Forms.Application.Idle, onIdle
+    End Sub
 
     Private Function Fields(ByVal doc As Document, ByVal name As String) As String()
         Return doc.Database.Listing().Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).
