@@ -79,8 +79,11 @@ Module TestHost
         Return System.Windows.Forms.Application.OpenForms.OfType(Of PaletteSet)().Last()
     End Function
 
+    ''' <summary>The palette set's panel of type T, on its tab brought to the front.</summary>
     Function PanelOf(Of T As Control)(ByVal palette As PaletteSet) As T
-        Return palette.Controls.Find(GetType(T).Name, True).OfType(Of T)().Single()
+        Dim panel As T = palette.Controls.Find(GetType(T).Name, True).OfType(Of T)().Single()
+        CType(panel.Parent.Parent, TabControl).SelectedTab = CType(panel.Parent, TabPage)
+        Return panel
     End Function
 
     Function StyleButtons(ByVal panel As Control) As Button()
