@@ -79,7 +79,7 @@ Public Class LabelStyleTests
         Dim doc = OpenDrawing(Drawing)
         Answer(Sub() GeneralControls.SetLabelStyle(Nothing, "Note", "Dup"), HandleOf(doc, "Note 1"), "Esc")
 
-        Dim noteId As ObjectId
+        Dim noteId As ObjectId = Nothing
         Answer(Sub() noteId = doc.Editor.GetEntity(New PromptEntityOptions("")).ObjectId, HandleOf(doc, "Note 1"))
         Using tr = doc.Database.TransactionManager.StartTransaction()
             Dim noteB As LabelStyle = CivilApplication.ActiveDocument.Styles.LabelStyles.GeneralNoteLabelStyles.Last().GetObject(OpenMode.ForRead)

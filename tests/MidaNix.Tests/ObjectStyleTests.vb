@@ -19,7 +19,7 @@ Public Class ObjectStyleTests
         "Profile | Profile 1 | PR2 | Align 1", "Profile | Profile 2 | PR2 | Align 2",
         "ProfileView | View 1 | PV2 | Align 1", "ProfileView | View 2 | PV2 | Align 2",
         "Section | Section 1 | S2 | Line 1", "Section | Section 2 | S2 | Line 2",
-        "SectionView | Section View 1 | SV2 | Line 1", "SectionView | Section View 2 | SV2 | Line 2",
+        "SectionView | Section View 1 | SV2 | Line 2", "SectionView | Section View 2 | SV2 | Line 1",
         "Structure | Structure 1 | ST2 | Net 1", "Structure | Structure 2 | ST2 | Net 2",
         "TinSurface | Surface 1 | SU2", "TinSurface | Surface 2 | SU2"}
 
@@ -107,22 +107,26 @@ Public Class ObjectStyleTests
     <Fact>
     Public Sub ListStylesEveryCheckedObjectAndEnds()
         Dim doc = OpenDrawing(Drawing)
-        Dim listed As String() = Nothing, checkedAfterClear As Integer = -1
+        Dim listed As String() = Nothing, sorted As String() = Nothing, checkedAfterClear As Integer = -1, checkedAfterInvert As String() = Nothing
         Dim shown = StyleFromList(doc, "Section Views", "SV1",
             Sub(list)
-                Click(list, "btnSrt")
                 listed = Items(list).Items.Cast(Of String)().ToArray()
+                Click(list, "btnSrt")
+                sorted = Items(list).Items.Cast(Of String)().ToArray()
                 Click(list, "btnSelAll")
                 Click(list, "btnSelNon")
                 checkedAfterClear = Items(list).CheckedItems.Count
                 Items(list).SetItemChecked(0, True)
                 Click(list, "btnInv")
+                checkedAfterInvert = Items(list).CheckedItems.Cast(Of String)().ToArray()
                 Items(list).SetItemChecked(0, True)
                 Click(list, "OK_Button")
             End Sub)
 
-        Assert.Equal({"Section View 1", "Section View 2"}, listed)
+        Assert.Equal({"Section View 2", "Section View 1"}, listed)
+        Assert.Equal({"Section View 1", "Section View 2"}, sorted)
         Assert.Equal(0, checkedAfterClear)
+        Assert.Equal({"Section View 2"}, checkedAfterInvert)
         Assert.Equal("SV1", StylesOf(doc, "Section View 1"))
         Assert.Equal("SV1", StylesOf(doc, "Section View 2"))
         Assert.Equal(1, PreviewAtPrompts.Count)
