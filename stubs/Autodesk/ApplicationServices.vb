@@ -58,7 +58,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         ''' The host's part: reads a drawing file (see Database.Read) and makes it the active document.
         ''' </summary>
         Public Function Open(ByVal fileName As String) As Document
-            Dim doc As New Document(fileName)
+            Dim doc As New Document
             doc.Database.Read(File.ReadAllLines(fileName))
             MdiActiveDocument = doc
             Return doc
@@ -76,13 +76,11 @@ Namespace Autodesk.AutoCAD.ApplicationServices
     End Class
 
     Public Class Document
-        Public ReadOnly Property Name As String
         Public ReadOnly Property Database As New Database
         Public ReadOnly Property Editor As Editor
         Friend ReadOnly CivilDocument As CivilDocument
 
-        Public Sub New(ByVal name As String)
-            Me.Name = name
+        Friend Sub New()
             Editor = New Editor(Database)
             CivilDocument = New CivilDocument(Database)
         End Sub

@@ -17,7 +17,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Me.Target = target
         End Sub
 
-        Public ReadOnly Property IsNull As Boolean
+        Friend ReadOnly Property IsNull As Boolean
             Get
                 Return Target Is Nothing
             End Get
@@ -141,7 +141,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         ''' <summary>Rolls back every change made through this transaction.</summary>
-        Public Sub Abort()
+        Private Sub Abort()
             For i As Integer = Undo.Count - 1 To 0 Step -1
                 Undo(i)()
             Next
