@@ -401,10 +401,10 @@ Public Class SetLabelStyleTP
 
         'adjust GB height based on the number of style buttons
         If MyControlArray.Count > 1 Then
-            ' Multiplication binds before subtraction, so each term loses 1 once rather than once
-            ' per button. For 3 buttons the height is 49 + (69 - 1) + (24 - 1) = 140. With zero or
-            ' one button the size set earlier is kept.
-            gbStyles.Size = New System.Drawing.Size(231, 49 + (23 * MyControlArray.Count - 1) + (8 * MyControlArray.Count - 1))
+            ' Each button after the first adds its height and the gap above it. For 3 buttons the
+            ' height is 49 + 23 * 2 + 8 * 2 = 111. With zero or one button the size set earlier is
+            ' kept.
+            gbStyles.Size = New System.Drawing.Size(231, 49 + (23 * (MyControlArray.Count - 1)) + (8 * (MyControlArray.Count - 1)))
         End If
     End Sub
 

@@ -190,9 +190,9 @@ Public Class SetObjectStyleTP
         ' With zero or one button the group box keeps its current size, so only a list of two or
         ' more grows it.
         If MyControlArray.Count > 1 Then
-            ' Precedence makes this 49 + (23 * Count - 1) + (8 * Count - 1); with 3 buttons the
-            ' height is 49 + 68 + 23 = 140, and the width is always 132 + 99 = 231.
-            gbStyles.Size = New System.Drawing.Size(((132) + 99), (49 + (23 * (MyControlArray.Count) - 1) + ((8) * MyControlArray.Count - 1)))
+            ' Each button after the first adds its height and the gap above it; with 3 buttons the
+            ' height is 49 + 46 + 16 = 111, and the width is always 132 + 99 = 231.
+            gbStyles.Size = New System.Drawing.Size(((132) + 99), (49 + (23 * (MyControlArray.Count - 1)) + ((8) * (MyControlArray.Count - 1))))
 
         End If
     End Sub

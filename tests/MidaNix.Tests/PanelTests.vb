@@ -32,7 +32,7 @@ Public Class PanelTests
             Dim buttons = StyleButtons(panel)
             Assert.Equal({"Basic", "Layout", "Proposed"}, buttons.Select(Function(b) b.Text))
             Assert.True(buttons(0).Top < buttons(1).Top AndAlso buttons(1).Top < buttons(2).Top)
-            Assert.Equal(49 + 23 * 3 - 1 + 8 * 3 - 1, panel.Controls.Find("gbStyles", True).Single().Height)
+            Assert.Equal(49 + (23 + 8) * 2, panel.Controls.Find("gbStyles", True).Single().Height)
 
             panel.cbxObjectTypeSelector.Text = "Feature Lines"
             Assert.Equal({"Grading"}, StyleButtons(panel).Select(Function(b) b.Text))
