@@ -430,7 +430,7 @@ Public Class SetLabelStyleTP
     ''' Runs when the Shared VariableChanged event is raised. It records the selected category and
     ''' removes the old buttons but builds no new ones; buttons come back only through ReloadStyles.
     ''' </summary>
-    Private Sub varChange() Handles Me.VariableChanged
+    Private Sub varChange(ByVal newDwg As Integer) Handles Me.VariableChanged
         currObject = cbxLabelTypeSelector.Text
 
         If MyControlArray.Count > 0 Then

@@ -6,6 +6,9 @@ Partial Class SetObjectStyleTP
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            ' The shared VariableChanged event would otherwise keep a disposed panel alive and run
+            ' its varChange.
+            If disposing Then RemoveHandler VariableChanged, AddressOf varChange
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If

@@ -46,7 +46,7 @@ Public Class SetObjectStyleTP
     ''' This clears the buttons but does not rebuild them; they return only when another object type
     ''' is picked. Load must run first, since MyControlArray is created there.
     ''' </summary>
-    Private Sub varChange() Handles Me.VariableChanged
+    Private Sub varChange(ByVal newDwg As Integer) Handles Me.VariableChanged
         
 
         currObject = cbxObjectTypeSelector.Text
