@@ -22,7 +22,7 @@ Partial Public Class GeneralControls
         Dim cSelectionPreviewVar As Integer
         Dim oPost As String
         ' The user's own SelectionPreview value is kept here so it can be put back; every way out
-        ' of the method below restores it before leaving.
+        ' of the method below, short of an exception, restores it before leaving.
         cSelectionPreviewVar = App.GetSystemVariable("SelectionPreview")
         ' The value 2 turns on hover highlighting while a command is asking for a pick, so the
         ' user sees which object will be taken before clicking.
@@ -742,6 +742,9 @@ surfaceSkip:
                 Exit Do
             Loop
         End If
+
+        ' A type that matches none of the branches above also gets the user's value back.
+        App.SetSystemVariable("SelectionPreview", cSelectionPreviewVar)
 
     End Sub
 #End Region

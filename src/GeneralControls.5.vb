@@ -34,8 +34,8 @@ Partial Public Class GeneralControls
         using_commandcounter_design = 0
 
         ' SelectionPreview is changed for the whole command. It is put back from OrigSelPreview on
-        ' each way out: a cancel, or a pass that ended with zero or several ids. Any new exit
-        ' needs the same restore.
+        ' each way out: a cancel, a pass that ended with zero or several ids, or the end of the
+        ' method. Any new exit needs the same restore.
         Dim OrigSelPreview As Integer = CInt(Application.GetSystemVariable("SelectionPreview"))
         Application.SetSystemVariable("SelectionPreview", 2)
         Dim sMultiple As String = Nothing
@@ -978,9 +978,8 @@ Partial Public Class GeneralControls
                         Else
                             Application.SetSystemVariable("SelectionPreview", OrigSelPreview)
                             ' This is Exit Do rather than Exit Sub. It leaves the loop and
-                            ' disposes the transaction, and it ends the method only because
-                            ' nothing follows this block. Code added after the block would still
-                            ' run on a cancel here.
+                            ' disposes the transaction, and the restore that follows the block
+                            ' still runs, as would any code added after it.
                             Exit Do
                         End If
                     Else
@@ -1006,6 +1005,8 @@ Partial Public Class GeneralControls
             Loop
         End If
 
+        ' A type that matches none of the blocks above also gets the user's value back.
+        Application.SetSystemVariable("SelectionPreview", OrigSelPreview)
 
     End Sub
 
