@@ -12,7 +12,7 @@ Public Class ObjectSelection
     ''' Fills the checklist with object names in the order the drawing returns them, and closes the
     ''' dialog when none are found.
     ''' </summary>
-    Private Sub SurfaceSelection_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ObjectSelection_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The name is kept for the message and captions. A value matching none of the branches
         ' below lists nothing, so the dialog closes at the empty-list check.
         Dim tObjectName As String = SetObjectStyleTP.currObject
@@ -134,8 +134,8 @@ Public Class ObjectSelection
             ElseIf SetObjectStyleTP.currObject = "Surfaces" Then
                 Dim srfcIds As ObjectIdCollection = civDoc.GetSurfaceIds
                 For Each objId In srfcIds
-                    Dim blockRef = TryCast(objId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
-                    clbObjects.Items.Add(blockRef.Name)
+                    Dim ent = TryCast(objId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
+                    clbObjects.Items.Add(ent.Name)
                 Next
             End If
             ' Objects were opened only for read, so committing changes nothing in the drawing; it
@@ -281,8 +281,8 @@ Public Class ObjectSelection
                     Next
                 Next
             ElseIf SetObjectStyleTP.currObject = "Structures" Then
-                Dim piepnetIds As ObjectIdCollection = civDoc.GetPipeNetworkIds
-                For Each itm2 In piepnetIds
+                Dim pipenetIds As ObjectIdCollection = civDoc.GetPipeNetworkIds
+                For Each itm2 In pipenetIds
                     Dim network = TryCast(itm2.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Network)
                     Dim structIDs As ObjectIdCollection = network.GetStructureIds
                     For Each itm3 In structIDs

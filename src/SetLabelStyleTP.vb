@@ -27,7 +27,7 @@ Public Class SetLabelStyleTP
     ''' </summary>
     Private MyControlArray As ButtonArrayLabelStyle = Nothing
 
-    Private Sub SetObjectStyleTP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub SetLabelStyleTP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         labelList.Add("Curve")
         labelList.Add("Line")
         labelList.Add("Note")

@@ -57,7 +57,7 @@ Public Class SetObjectStyleTP
             Next i
             MyControlArray = New ButtonArrayObjectStyle(Me.gbStyles)
             ' Resets the group box to 231 by 49, the same size ReloadStyles uses.
-            gbStyles.Size = New System.Drawing.Size((132) + 99, 49)
+            gbStyles.Size = New System.Drawing.Size(231, 49)
         End If
 
     End Sub
@@ -183,7 +183,7 @@ Public Class SetObjectStyleTP
                 MyControlArray(i).Dispose()
             Next i
             MyControlArray = New ButtonArrayObjectStyle(Me.gbStyles)
-            gbStyles.Size = New System.Drawing.Size((132) + 99, 49)
+            gbStyles.Size = New System.Drawing.Size(231, 49)
         End If
         CreateStyleButtons()
 
@@ -191,8 +191,8 @@ Public Class SetObjectStyleTP
         ' more grows it.
         If MyControlArray.Count > 1 Then
             ' Each button after the first adds its height and the gap above it; with 3 buttons the
-            ' height is 49 + 46 + 16 = 111, and the width is always 132 + 99 = 231.
-            gbStyles.Size = New System.Drawing.Size(((132) + 99), (49 + (23 * (MyControlArray.Count - 1)) + ((8) * (MyControlArray.Count - 1))))
+            ' height is 49 + 46 + 16 = 111, and the width is always 231.
+            gbStyles.Size = New System.Drawing.Size(231, 49 + (23 * (MyControlArray.Count - 1)) + (8 * (MyControlArray.Count - 1)))
 
         End If
     End Sub
