@@ -48,11 +48,11 @@ Partial Public Class GeneralControls
                     Next
                     ' The target is opened for write inside the same transaction, so the new style
                     ' appears only once that transaction commits.
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Alignment = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Alignment)
-                    acPipe.StyleId = acStyleID
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Alignment = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Alignment)
+                    acTarget.StyleId = acStyleID
                     ' The leading line feed puts the message on its own command-line row rather
                     ' than after the prompt text.
-                    acEd.WriteMessage(vbLf & "Selected " & "alignment " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    acEd.WriteMessage(vbLf & "Selected alignment " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Feature Lines" Then 'feature lines
                     Dim acStyColl As FeatureLineStyleCollection = civDoc.Styles.FeatureLineStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -62,9 +62,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.FeatureLine = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.FeatureLine)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "feature line " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.FeatureLine = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.FeatureLine)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected feature line " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Parcels" Then 'parcels
                     Dim acStyColl As ParcelStyleCollection = civDoc.Styles.ParcelStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -74,9 +74,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Parcel = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Parcel)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "parcel " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Parcel = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Parcel)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected parcel " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Pipes" Then 'pipes
                     Dim acStyColl As PipeStyleCollection = civDoc.Styles.PipeStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -86,9 +86,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Pipe = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Pipe)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "pipe " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Pipe = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Pipe)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected pipe " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Profiles" Then 'profile
                     Dim acStyColl As ProfileStyleCollection = civDoc.Styles.ProfileStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -98,9 +98,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Profile = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Profile)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "profile " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Profile = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Profile)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected profile " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Profile Views" Then 'profile view
                     Dim acStyColl As ProfileViewStyleCollection = civDoc.Styles.ProfileViewStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -110,9 +110,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.ProfileView = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.ProfileView)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "profile view " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.ProfileView = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.ProfileView)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected profile view " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Sections" Then 'section
                     Dim acStyColl As SectionStyleCollection = civDoc.Styles.SectionStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -122,9 +122,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Section = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Section)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "section " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Section = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Section)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected section " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Section Views" Then 'section view
                     Dim acStyColl As SectionViewStyleCollection = civDoc.Styles.SectionViewStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -134,9 +134,9 @@ Partial Public Class GeneralControls
                             acStyleID = acSty.ObjectId
                         End If
                     Next
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.SectionView = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.SectionView)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "section view " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.SectionView = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.SectionView)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected section view " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Structures" Then 'structure
                     Dim acStyColl As StructureStyleCollection = civDoc.Styles.StructureStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -148,9 +148,9 @@ Partial Public Class GeneralControls
                     Next
                     ' Structure is a Visual Basic keyword, so the type name must be written in
                     ' brackets.
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.[Structure] = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.[Structure])
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "structure " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.[Structure] = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.[Structure])
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected structure " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 ElseIf ObjectType = "Surfaces" Then 'surface
                     Dim acStyColl As SurfaceStyleCollection = civDoc.Styles.SurfaceStyles
                     For Each acObjID As ObjectId In acStyColl
@@ -162,9 +162,9 @@ Partial Public Class GeneralControls
                     Next
                     ' Surface is the shared base type, so TIN and grid surfaces are both handled
                     ' here.
-                    Dim acPipe As Autodesk.Civil.DatabaseServices.Surface = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Surface)
-                    acPipe.StyleId = acStyleID
-                    acEd.WriteMessage(vbLf & "Selected " & "surface " & acPipe.Name & " style changed to " & StyleName & " ... ")
+                    Dim acTarget As Autodesk.Civil.DatabaseServices.Surface = TryCast(objID.GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Surface)
+                    acTarget.StyleId = acStyleID
+                    acEd.WriteMessage(vbLf & "Selected surface " & acTarget.Name & " style changed to " & StyleName & " ... ")
                 End If
 
 

@@ -312,10 +312,10 @@ Partial Public Class GeneralControls
 
                                 ' Sections sit three levels below an alignment: sample line group,
                                 ' then sample line, then the sections of that sample line.
-                                Dim sampleLineIds As ObjectIdCollection = alignmentObj.GetSampleLineGroupIds
-                                For Each sampleLineID As ObjectId In sampleLineIds
+                                Dim sampleLineGroupIds As ObjectIdCollection = alignmentObj.GetSampleLineGroupIds
+                                For Each sampleLineGroupID As ObjectId In sampleLineGroupIds
 
-                                    Dim sampleLineGroupObj As SampleLineGroup = TryCast(sampleLineID.GetObject(OpenMode.ForRead), SampleLineGroup)
+                                    Dim sampleLineGroupObj As SampleLineGroup = TryCast(sampleLineGroupID.GetObject(OpenMode.ForRead), SampleLineGroup)
                                     For Each sampleLineValue In sampleLineGroupObj.GetSampleLineIds
 
                                         Dim sampleLineObj As SampleLine = TryCast(sampleLineValue.GetObject(OpenMode.ForRead), SampleLine)
@@ -370,10 +370,10 @@ Partial Public Class GeneralControls
 
                                 ' Section views use the same path as sections: alignment, then
                                 ' sample line group, then sample line.
-                                Dim sampleLineIds As ObjectIdCollection = alignmentObj.GetSampleLineGroupIds
-                                For Each sampleLineID As ObjectId In sampleLineIds
+                                Dim sampleLineGroupIds As ObjectIdCollection = alignmentObj.GetSampleLineGroupIds
+                                For Each sampleLineGroupID As ObjectId In sampleLineGroupIds
 
-                                    Dim sampleLineGroupObj As SampleLineGroup = TryCast(sampleLineID.GetObject(OpenMode.ForRead), SampleLineGroup)
+                                    Dim sampleLineGroupObj As SampleLineGroup = TryCast(sampleLineGroupID.GetObject(OpenMode.ForRead), SampleLineGroup)
                                     For Each sampleLineValue In sampleLineGroupObj.GetSampleLineIds
 
                                         Dim sampleLineObj As SampleLine = TryCast(sampleLineValue.GetObject(OpenMode.ForRead), SampleLine)

@@ -137,19 +137,19 @@ alignSkip:
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
                     'prompt user to select a feature line
-                    Dim alignOp As New PromptEntityOptions(vbLf & "Select Feature Line" & oPost & ": ")
-                    alignOp.SetRejectMessage(vbLf & "Selected object is not a feature line... ")
+                    Dim lineOp As New PromptEntityOptions(vbLf & "Select Feature Line" & oPost & ": ")
+                    lineOp.SetRejectMessage(vbLf & "Selected object is not a feature line... ")
                     ' The reject message was set first as the API requires; False also accepts
                     ' types derived from FeatureLine.
-                    alignOp.AddAllowedClass(GetType(FeatureLine), False)
+                    lineOp.AddAllowedClass(GetType(FeatureLine), False)
                     If SetObjectStyleTP.SelectMultiple = True Then
                         ' Without AllowNone the status None never comes back, and the list dialog
                         ' below cannot open.
-                        alignOp.AllowNone = True
+                        lineOp.AllowNone = True
                     End If
-                    Dim alignOr As PromptEntityResult = doc.Editor.GetEntity(alignOp)
+                    Dim lineOr As PromptEntityResult = doc.Editor.GetEntity(lineOp)
 
-                    Select Case alignOr.Status
+                    Select Case lineOr.Status
                         Case PromptStatus.None 'user wants to select from list
                             Using form As New ObjectSelection
                                 AcadApp.ShowModalDialog(form)
@@ -167,7 +167,7 @@ alignSkip:
                     End Select
 
                     'add object to collection
-                    SelObjIdColl.Add(alignOr.ObjectId)
+                    SelObjIdColl.Add(lineOr.ObjectId)
 lineSkip:
 
                     'if you have object then apply style to it
