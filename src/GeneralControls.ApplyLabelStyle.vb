@@ -276,7 +276,7 @@ Partial Public Class GeneralControls
                     ' checked before it is cast.
                     Dim tempentity As Autodesk.AutoCAD.DatabaseServices.Entity
                     Dim StyleHolder As Autodesk.Civil.DatabaseServices.PipeLabel
-                    Dim StyleHolder1 As Autodesk.Civil.DatabaseServices.PipeProfileLabel
+                    Dim ProfileStyleHolder As Autodesk.Civil.DatabaseServices.PipeProfileLabel
                     Dim docLabelStyle As Autodesk.Civil.DatabaseServices.Styles.LabelStyle
 
                     'Check in the Root Styles..
@@ -311,8 +311,8 @@ Partial Public Class GeneralControls
                         StyleHolder.StyleId = LabelStyleId
                     End If
                     If tempentity.GetType = GetType(Autodesk.Civil.DatabaseServices.PipeProfileLabel) Then
-                        StyleHolder1 = objid.GetObject(OpenMode.ForWrite)
-                        StyleHolder1.StyleId = LabelStyleId
+                        ProfileStyleHolder = objid.GetObject(OpenMode.ForWrite)
+                        ProfileStyleHolder.StyleId = LabelStyleId
                     End If
 
                 ElseIf ObjectType = "Profile View Depth" Then

@@ -30,9 +30,6 @@ Partial Public Class GeneralControls
         Dim Doc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
         Dim Ed As Editor = Doc.Editor
 
-        Dim using_commandcounter_design As Integer
-        using_commandcounter_design = 0
-
         ' SelectionPreview is changed for the whole command. It is put back from OrigSelPreview on
         ' each way out: a cancel, a pass that ended with zero or several ids, or the end of the
         ' method. Any new exit needs the same restore.
@@ -170,10 +167,10 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim CvLbl As GeneralSegmentLabel = _
+                            Dim LnLbl As GeneralSegmentLabel = _
                                      TryCast(ObjId.GetObject(OpenMode.ForRead), GeneralSegmentLabel)
 
-                            ApplyLabelStyle(ObjectType, CvLbl.ObjectId, SetStyleNm)
+                            ApplyLabelStyle(ObjectType, LnLbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -249,7 +246,7 @@ Partial Public Class GeneralControls
         If ObjectType = "Parcel Area" Then
             ' This is the target of the GoTo further down. It sits outside the Do, so the jump
             ' re-enters the loop from the top and prompts again.
-            LABEL_START12:
+            parcelAreaStart:
             Do
 
                 SelObjIdColl = New ObjectIdCollection
@@ -302,12 +299,12 @@ Partial Public Class GeneralControls
                             Else
                                 Ed.WriteMessage(vbLf & "Selected parcel does not have " & _
                                                 "any parcel area labels... ")
-                                ' Jumping to LABEL_START12 leaves the Using block, so currentTrans
+                                ' Jumping to parcelAreaStart leaves the Using block, so currentTrans
                                 ' is disposed without the Commit below, and a new pass starts with
                                 ' a fresh collection and a fresh transaction. One parcel without
                                 ' area labels restarts the whole pass, even when parcels before it
                                 ' in the list already went through ApplyLabelStyle.
-                                GoTo LABEL_START12
+                                GoTo parcelAreaStart
                             End If
 
                         Next
@@ -478,8 +475,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As Autodesk.Civil.DatabaseServices.PipeSectionLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.PipeSectionLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As Autodesk.Civil.DatabaseServices.PipeSectionLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.PipeSectionLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -548,8 +545,8 @@ Partial Public Class GeneralControls
                             ' Both tests run for every entity. A runtime type equals at most one
                             ' of the two classes, so each label is styled once.
                             If et.GetType Is GetType(Autodesk.Civil.DatabaseServices.PipeProfileLabel) Then
-                                Dim bnd As Autodesk.Civil.DatabaseServices.PipeProfileLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.PipeProfileLabel)
-                                ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                                Dim lbl As Autodesk.Civil.DatabaseServices.PipeProfileLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.PipeProfileLabel)
+                                ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                             End If
 
 
@@ -606,8 +603,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As ProfileViewDepthLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), ProfileViewDepthLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As ProfileViewDepthLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), ProfileViewDepthLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -661,8 +658,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As StationElevationLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StationElevationLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As StationElevationLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StationElevationLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -716,8 +713,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As StructureLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As StructureLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -769,8 +766,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As StructureProfileLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureProfileLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As StructureProfileLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureProfileLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -822,8 +819,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As StructureSectionLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureSectionLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As StructureSectionLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), StructureSectionLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -877,8 +874,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As SurfaceContourLabelGroup = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceContourLabelGroup)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As SurfaceContourLabelGroup = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceContourLabelGroup)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -930,8 +927,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As SurfaceSlopeLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceSlopeLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As SurfaceSlopeLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceSlopeLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
@@ -988,8 +985,8 @@ Partial Public Class GeneralControls
 
                     If SelObjIdColl.Count > 0 Then
                         For Each ObjId As ObjectId In SelObjIdColl
-                            Dim bnd As SurfaceElevationLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceElevationLabel)
-                            ApplyLabelStyle(ObjectType, bnd.ObjectId, SetStyleNm)
+                            Dim lbl As SurfaceElevationLabel = TryCast(ObjId.GetObject(OpenMode.ForRead), SurfaceElevationLabel)
+                            ApplyLabelStyle(ObjectType, lbl.ObjectId, SetStyleNm)
                         Next
                         currentTrans.Commit()
                     End If
