@@ -31,8 +31,6 @@ Partial Public Class GeneralControls
     ''' style collection is searched per call.
     ''' </summary>
     Public Shared Sub ApplyLabelStyle(ByVal ObjectType As String, ByVal objid As ObjectId, ByVal StyleName As String)
-        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = _
-                Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim adoc As Autodesk.AutoCAD.ApplicationServices.Document = _
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Autodesk.AutoCAD.EditorInput.Editor = _

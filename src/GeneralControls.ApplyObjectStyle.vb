@@ -17,9 +17,7 @@ Partial Public Class GeneralControls
     ''' names in the collection for that object type.
     ''' </summary>
     Public Shared Sub ApplyObjectStyle(ByVal ObjectType As String, ByVal objID As ObjectId, ByVal StyleName As String)
-        ' The database and the document are both read from the active document, so this method
-        ' always works on the drawing in focus.
-        Dim acCurDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        ' The document is the active one, so this method always works on the drawing in focus.
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim acEd As Editor = acDoc.Editor
         ' Styles come from the active Civil document, the same drawing whose database holds objID.

@@ -18,8 +18,6 @@ Partial Public Class GeneralControls
     Public Shared Sub oldApplyObjectStyle(ByVal ObjectType As String, ByVal ObjectName As String, ByVal StyleName As String)
 
         'get current drawing information
-        Dim acCurDb As Database
-        acCurDb = Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim acDoc As Document
         acDoc = Core.Application.DocumentManager.MdiActiveDocument
         Dim acCurEd As Editor

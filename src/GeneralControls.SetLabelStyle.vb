@@ -26,7 +26,6 @@ Partial Public Class GeneralControls
         ' the strings tested below exactly. It selects the prompt text and the class filter, and
         ' it is passed on to ApplyLabelStyle. Every block repeats the same flow, so a change to
         ' that flow belongs in all of them.
-        Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Dim Doc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
         Dim Ed As Editor = Doc.Editor
 
@@ -49,7 +48,6 @@ Partial Public Class GeneralControls
                 ' not applied again.
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 ' There is one transaction per pass. It is committed only when at least one id was
                 ' processed, and the Using disposes it before the next prompt.
                 Using currentTrans As Transaction = _
@@ -135,7 +133,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -193,7 +190,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -251,7 +247,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -330,7 +325,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -387,7 +381,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -444,7 +437,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -499,7 +491,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -572,7 +563,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -627,7 +617,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -682,7 +671,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -737,7 +725,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -790,7 +777,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -843,7 +829,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -898,7 +883,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -951,7 +935,6 @@ Partial Public Class GeneralControls
 
                 SelObjIdColl = New ObjectIdCollection
 
-                Dim doc2 As CivilDocument = CivilApplication.ActiveDocument
                 Using currentTrans As Transaction = _
                     HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 

@@ -15,10 +15,7 @@ Partial Public Class GeneralControls
 #Region "Set Object Style"
     'set object style
     Public Shared Sub SetObjectStyle(host As GroupBox, ObjectType As String, SetStyleNm As String)
-        Dim db As Database = App.DocumentManager.MdiActiveDocument.Database
         Dim doc As Document = App.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
-        Dim counter As Integer = 0
         Dim cSelectionPreviewVar As Integer
         Dim oPost As String
         ' The user's own SelectionPreview value is kept here so it can be put back; every way out
@@ -48,8 +45,6 @@ Partial Public Class GeneralControls
             Do
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
                     'prompt user to select an alignment in drawing or from list
@@ -130,9 +125,6 @@ alignSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -201,9 +193,6 @@ lineSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -269,9 +258,6 @@ parcelSkip:
             Do
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
-
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
@@ -339,9 +325,6 @@ pipeSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -408,9 +391,6 @@ profileSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -476,9 +456,6 @@ profileViewSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -543,9 +520,6 @@ sectionSkip:
             Do
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
-
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
@@ -613,9 +587,6 @@ sectionViewSkip:
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
 
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
-
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
 
@@ -681,9 +652,6 @@ structureSkip:
             Do
                 'create new objectIdCollection
                 SelObjIdColl = New ObjectIdCollection
-
-                'get the current document
-                Dim civDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 'create a new transaction
                 Using tx As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
